@@ -1,0 +1,11 @@
+Public Class PageVisits
+    Public Sub PageRegister(PageName As String, IP As String)
+        Dim SQl As New SQLCON
+        Dim cmd As New Data.SqlClient.SqlCommand("Insert Into PageVisits(PageName,IP) Values(@PageName,@IP)", SQl.SqlCon)
+        cmd.Parameters.AddWithValue("@PageName", PageName)
+        cmd.Parameters.AddWithValue("@IP", IP)
+        SQl.SqlCon.Open()
+        cmd.ExecuteNonQuery()
+        SQl.SqlCon.Close()
+    End Sub
+End Class

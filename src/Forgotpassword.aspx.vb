@@ -27,7 +27,7 @@ Partial Public Class Admin_Forgotpassword
         CH = New CreateHtml
 
         If GetPassword(txtUserName.Text).ToString <> "Error" Then
-            Dim InfoArr = Split(GetPassword(txtUserName.Text).ToString, "^")
+            Dim InfoArr = GetPassword(txtUserName.Text)
             lblMessage.ForeColor = Drawing.Color.Green
             lblMessage.Text = "Your account info was sent to email address below <Br /> <br />" + Server.HtmlEncode(txtUserName.Text) + " <br /> <br />Please check your mail box."
             SE.Sender(BI.ContactUsEmail, BI.ContactDisplay, BI.ContactUsPass, InfoArr(1), CStr(CH.CreateForgotenPassword(Server.MapPath(Request.ApplicationPath) & "..\Email\ForgotPassword.htm", InfoArr(0), InfoArr(1), InfoArr(2), InfoArr(3))), BI.ForgottenPasswordSubject, "")
@@ -38,7 +38,7 @@ Partial Public Class Admin_Forgotpassword
 
     End Sub
     Public Function GetPassword(ByVal UserName) As Object
-        Dim UserNameList As String = String.Empty
+        Dim UserNameList As Object = String.Empty
         If Not UserName Is Nothing Then
             SQl = New SQLCON
             cmd = New SqlCommand
@@ -46,13 +46,16 @@ Partial Public Class Admin_Forgotpassword
             cmd.CommandText = "Select FullName,Email,Password,RegDate From Members Where Email=@Email And Active='True'"
             cmd.Parameters.AddWithValue("@Email", UserName)
             SQl.SqlCon.Open()
-            Dim rd As SqlDataReader = cmd.ExecuteReader()
-            If rd.Read() Then
-                UserNameList = rd(0).ToString + "^" + rd(1).ToString + "^" + rd(2).ToString + "^" + rd(3).ToString
-            Else
-                UserNameList = "Error"
-            End If
-            SQl.SqlCon.Close()
+            Try
+                Dim rd As SqlDataReader = cmd.ExecuteReader()
+                If rd.Read() Then
+                    UserNameList = New String() {rd(0).ToString, rd(1).ToString, rd(2).ToString, rd(3).ToString}
+                Else
+                    UserNameList = "Error"
+                End If
+            Finally
+                SQl.SqlCon.Close()
+            End Try
         End If
 
         Return UserNameList

@@ -30,7 +30,7 @@ Partial Public Class Admin_Forgotpassword
             Dim InfoArr = GetPassword(txtUserName.Text)
             lblMessage.ForeColor = Drawing.Color.Green
             lblMessage.Text = "Your account info was sent to email address below <Br /> <br />" + Server.HtmlEncode(txtUserName.Text) + " <br /> <br />Please check your mail box."
-            SE.Sender(BI.ContactUsEmail, BI.ContactDisplay, BI.ContactUsPass, InfoArr(1), CStr(CH.CreateForgotenPassword(Server.MapPath(Request.ApplicationPath) & "..\Email\ForgotPassword.htm", InfoArr(0), InfoArr(1), InfoArr(2), InfoArr(3))), BI.ForgottenPasswordSubject, "")
+            SE.Sender(BI.ContactUsEmail, BI.ContactDisplay, BI.ContactUsPass, InfoArr(1), CH.CreateForgotenPassword(Server.MapPath(Request.ApplicationPath) & "..\Email\ForgotPassword.htm", InfoArr(0), InfoArr(1), InfoArr(2), InfoArr(3)), BI.ForgottenPasswordSubject, "")
         Else
             lblMessage.ForeColor = Drawing.Color.Red
             lblMessage.Text = "This username is not valid on ower database<br /> <br />Please try again."
